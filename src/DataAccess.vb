@@ -95,8 +95,10 @@ Public Class DataAccess
     End Function
 
     Public Sub Execute(ByVal sp As String)
+        Dim dejaAbierto As Boolean = False
         Try
             If myConnection.State <> ConnectionState.Open Then
+                dejaAbierto = True
                 myConnection.Open()
             End If
 
@@ -115,7 +117,7 @@ Public Class DataAccess
         Catch ex As Exception
             Throw ex
         Finally
-            myConnection.Close()
+            If dejaAbierto Then myConnection.Close()
         End Try
     End Sub
 

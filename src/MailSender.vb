@@ -54,6 +54,8 @@ Public Class MailSender
         smtp.Host = _config.SmtpServer
         smtp.Timeout = _config.SmtpConnectionTimeout
         smtp.Port = _config.SmtpServerPort
+        smtp.DeliveryMethod = _config.SendUsing
+        smtp.PickupDirectoryLocation = _config.PickupDirectoryLocation
         If _config.RequiereSSL.HasValue Then
             smtp.EnableSsl = _config.RequiereSSL.Value
         End If
