@@ -54,9 +54,11 @@ Public Class DataAccess
     End Sub
     Public Sub CommitTransaction()
         myTransaction.Commit()
+        myTransaction = Nothing
     End Sub
     Public Sub RollbakTransaction()
         myTransaction.Rollback()
+        myTransaction = Nothing
     End Sub
 
     Public Function GetDataTable(ByVal query As String) As System.Data.DataTable

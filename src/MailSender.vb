@@ -42,7 +42,7 @@ Public Class MailSender
                     Try
                         smtp.Send(msg)
                     Catch ex As Exception
-
+                        Throw
                     End Try
 
                 End Using

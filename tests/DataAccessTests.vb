@@ -39,6 +39,7 @@ Public Class DataAccessTests
         da.Execute("INSERT INTO prueba_valvovex VALUES (2)")
         Assert.Equal(2L, da.GetDataTable("SELECT count(*) FROM prueba_valvovex").Rows(0)(0))
         If confirmar Then da.CommitTransaction() Else da.RollbakTransaction()
+        Assert.Equal(If(confirmar, 2L, 0L), da.GetDataTable("SELECT count(*) FROM prueba_valvovex").Rows(0)(0))
         da.CloseConection()
         Assert.Equal(If(confirmar, 2, 0), Cuenta())
     End Sub
