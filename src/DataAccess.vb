@@ -62,19 +62,19 @@ Public Class DataAccess
     End Sub
 
     Public Function GetDataTable(ByVal query As String) As System.Data.DataTable
-        Dim dejaAbierto As Boolean = False
+        Dim abiertaAqui As Boolean = False
         Try
             ' The connection is opened only when needed and closed in Finally only if opened here.
             ' A connection the caller opened, for example for a transaction, stays open.
             If myConnection.State <> ConnectionState.Open Then
-                dejaAbierto = True
+                abiertaAqui = True
                 myConnection.Open()
 
             End If
             Dim da As DbDataAdapter = myProvider.CreateDataAdapter
             myCommand = myProvider.CreateCommand
             myCommand.CommandTimeout = _timeout
-            Dim ds As New System.Data.DataTable("Datos")
+            Dim dt As New System.Data.DataTable("Datos")
 
 
             myCommand.Connection = myConnection
@@ -87,27 +87,25 @@ Public Class DataAccess
             myCommand.CommandText = query
 
             da.SelectCommand = myCommand
-            da.Fill(ds)
-            Return ds
+            da.Fill(dt)
+            Return dt
         Catch ex As Exception
             Throw ex
         Finally
-            If dejaAbierto Then myConnection.Close()
+            If abiertaAqui Then myConnection.Close()
         End Try
     End Function
 
     Public Sub Execute(ByVal sp As String)
-        Dim dejaAbierto As Boolean = False
+        Dim abiertaAqui As Boolean = False
         Try
             If myConnection.State <> ConnectionState.Open Then
-                dejaAbierto = True
+                abiertaAqui = True
                 myConnection.Open()
             End If
 
-            Dim da As DbDataAdapter = myProvider.CreateDataAdapter
             myCommand = myProvider.CreateCommand
             myCommand.CommandTimeout = _timeout
-            Dim ds As New DataSet()
 
             myCommand.Connection = myConnection
             If Not myTransaction Is Nothing Then
@@ -119,7 +117,7 @@ Public Class DataAccess
         Catch ex As Exception
             Throw ex
         Finally
-            If dejaAbierto Then myConnection.Close()
+            If abiertaAqui Then myConnection.Close()
         End Try
     End Sub
 
