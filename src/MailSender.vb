@@ -17,8 +17,7 @@ Public Class MailSender
     End Property
 
     Public Sub New()
-        Dim cfg As New ValvoVex.Configuration.MailConfig
-        _config = cfg
+        _config = New ValvoVex.Configuration.MailConfig
     End Sub
 
 
@@ -39,11 +38,7 @@ Public Class MailSender
                 If attach IsNot Nothing Then msg.Attachments.Add(attach)
                 Using smtp As SmtpClient = GetSmtpClient()
                     'Envio el mensaje 
-                    Try
-                        smtp.Send(msg)
-                    Catch ex As Exception
-                        Throw
-                    End Try
+                    smtp.Send(msg)
 
                 End Using
             End Using

@@ -33,7 +33,7 @@ Public Class MailConfig
 
                     Case "SmtpAuthenticate"
                         ' Stored as an integer flag: "true" becomes 1 and "false" becomes 0.
-                        Me.SmtpAuthenticate = Integer.Parse(IIf(Boolean.Parse(nodoHijo.InnerText), "1", "0").ToString)
+                        Me.SmtpAuthenticate = If(Boolean.Parse(nodoHijo.InnerText), 1, 0)
 
                     Case "SmtpServer"
                         Me.SmtpServer = nodoHijo.InnerText
@@ -57,12 +57,9 @@ Public Class MailConfig
 
                     Case "Pwd"
                         Dim cript As New Eniac.Ayudantes.Criptografia()
-
-
                         ' The password is stored encrypted and held decrypted in memory from here
                         ' on.
-                        Dim pwd As String = cript.DecryptString128Bit(nodoHijo.InnerText, "clave")
-                        Me.Pwd = pwd
+                        Me.Pwd = cript.DecryptString128Bit(nodoHijo.InnerText, "clave")
 
                     Case "PickupDirectoryLocation"
                         Me.PickupDirectoryLocation = nodoHijo.InnerText
